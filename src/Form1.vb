@@ -41,6 +41,8 @@ Public Class Form1
         ' that name must all exist.
         If My.Computer.FileSystem.FileExists(strParametres) Then
             PrintRappel1()
+        Else
+            Me.Close()
         End If
 
     End Sub
