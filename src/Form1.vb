@@ -112,13 +112,6 @@ Public Class Form1
                         DRR(3) = DR(3)
                         DRR(4) = DR(4)
                         DRR(5) = DR(5)
-                        ' CDec parses text with the current culture, so the decimal separator in
-                        ' the XML must match it. This is why the error message shows that
-                        ' separator.
-                        DRR(6) = CDec(DR(6))
-                        DRR(7) = CDec(DR(7))
-                        DRR(8) = CDec(DR(8))
-                        DRR(9) = CDec(DR(9))
                         DRR(10) = DR(10)
 
                         CultureSysteme = My.Computer.Info.InstalledUICulture
@@ -126,6 +119,13 @@ Public Class Form1
                         CultureUIApplication = My.Application.UICulture
 
                         Try
+                            ' CDec parses text with the current culture, so the decimal separator in
+                            ' the XML must match it. This is why the error message shows that
+                            ' separator.
+                            DRR(6) = CDec(DR(6))
+                            DRR(7) = CDec(DR(7))
+                            DRR(8) = CDec(DR(8))
+                            DRR(9) = CDec(DR(9))
                             DTUnique.Rows.Add(DRR)
                         Catch ex As Exception
                             MsgBox("Probleme lors de la lecture des Cultureinfo : " + CultureUIApplication.NumberFormat.CurrencyDecimalSeparator)
@@ -280,6 +280,7 @@ Public Class Form1
                     MsgBox("Erreur : " + ex.Message, MsgBoxStyle.Exclamation, "Erreur List & Labels")
                 End Try
 
+                llAllFusion.Dispose()
 
             Case "P"
 
@@ -323,10 +324,6 @@ Public Class Form1
                         DRR(3) = DR(3)
                         DRR(4) = DR(4)
                         DRR(5) = DR(5)
-                        DRR(6) = CDec(DR(6))
-                        DRR(7) = CDec(DR(7))
-                        DRR(8) = CDec(DR(8))
-                        DRR(9) = CDec(DR(9))
                         DRR(10) = DR(10)
 
                         CultureSysteme = My.Computer.Info.InstalledUICulture
@@ -334,6 +331,10 @@ Public Class Form1
                         CultureUIApplication = My.Application.UICulture
 
                         Try
+                            DRR(6) = CDec(DR(6))
+                            DRR(7) = CDec(DR(7))
+                            DRR(8) = CDec(DR(8))
+                            DRR(9) = CDec(DR(9))
                             DTUnique.Rows.Add(DRR)
                         Catch ex As Exception
                             MsgBox("Probleme lors de la lecture des Cultureinfo : " + CultureUIApplication.NumberFormat.CurrencyDecimalSeparator)

@@ -61,6 +61,21 @@ Public Class JobsTests
     End Sub
 
     <Fact>
+    Public Sub ExportAndPreviewReportARowThatIsNotANumberAndFinishEveryBatch()
+        File.WriteAllText(InFolder("Rappel_2.xml"), File.ReadAllText(InFolder("Rappel_2.xml")).Replace("<Montant>99.90<", "<Montant>abc<"))
+        Start("Rappel_2.xml", "/E")
+        Press(NextWindow(), "Return")
+        Ends()
+        Assert.Contains("C003", File.ReadAllText(InFolder("Rappel_2.pdf")))
+        Start("Rappel_2.xml", "/P")
+        Dim message = NextWindow()
+        Press(message, "Return")
+        Press(NextWindow(message), "Escape")
+        Ends()
+        Assert.Empty(Directory.GetFiles(folder, "Rappel_*.l*"))
+    End Sub
+
+    <Fact>
     Public Sub TooFewArgumentsShowsAMessageAndWritesNothing()
         Start("Rappel_2.xml")
         Press(NextWindow(), "Return")
